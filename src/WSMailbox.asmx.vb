@@ -305,7 +305,7 @@ Public Class Mailbox
             strFromAddress = objMailbox.GetMailboxStringValue("ReplyAddress", "", True)
 
             If strFromAddress.Length = 0 Then
-                Using append As New AddressMap
+                Using append As New MailEnable.Administration.AddressMap
                     append.Account = Postoffice
                     append.DestinationAddress = "[SF:" & Postoffice & "/" & MailboxName & "]"
                     append.SourceAddress = ""

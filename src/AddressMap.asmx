@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="AddressMap.asmx.vb" Class="FenlaRex.AddressMap" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="Directory.asmx.vb" Class="FenlaRex.Directory" %>

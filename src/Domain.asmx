@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="Domain.asmx.vb" Class="FenlaRex.Domain" %>

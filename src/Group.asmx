@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="Group.asmx.vb" Class="FenlaRex.Group" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="GroupMember.vb" Class="FenlaRex.GroupMember" %>

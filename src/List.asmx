@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="List.vb" Class="FenlaRex.List" %>

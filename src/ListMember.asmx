@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="ListMember.vb" Class="FenlaRex.ListMember" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="WSLogin.asmx.vb" Class="FenlaRex.Login" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="WSMailbox.asmx.vb" Class="FenlaRex.Mailbox" %>

@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="WSPostOffice.asmx.vb" Class="FenlaRex.PostOffice" %>

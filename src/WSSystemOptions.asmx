@@ -1,0 +1,1 @@
+<%@ WebService Language="vb" CodeBehind="WSSystemOptions.asmx.vb" Class="FenlaRex.SystemOptions" %>

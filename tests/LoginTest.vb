@@ -1,0 +1,45 @@
+Imports Xunit
+
+<Collection("Server")>
+Public Class LoginTest
+    Private ReadOnly Server As Server
+
+    Public Sub New(ByVal Server As Server)
+        Me.Server = Server
+    End Sub
+
+    Private Function Number(ByVal Method As String, ParamArray Args() As Object) As Long
+        Return Server.Number("WSLogin", Method, Args)
+    End Function
+
+    Private Function AddLogin(ByVal Username As String, ByVal Password As String) As Long
+        Return Number("AddLogin", "PostOffice", "jobs7", "Username", Username, "Password", Password, "Description", "",
+                      "Status", 1, "Rights", "USER")
+    End Function
+
+    <Fact>
+    Public Sub AddsGetsListsEditsAndRemovesLogins()
+        Assert.Equal(0L, AddLogin("bob", ""))
+        Assert.Equal(0L, AddLogin("bob", "tab" & vbTab))
+        Assert.Equal(0L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
+        Assert.Equal(1L, AddLogin("bob", "secret"))
+        Assert.Equal(1L, AddLogin("alice@jobs7", "other"))
+        Assert.Equal(0L, AddLogin("bob", "again"))
+        Assert.Equal(1L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
+        Dim Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "jobs7", "Username", "alice")
+        Assert.Equal({"alice@jobs7"}, Values(Found, "UserName"))
+        Assert.Equal({"other"}, Values(Found, "Password"))
+        Dim Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"bob@jobs7", "alice@jobs7"}, Values(Listed, "UserName"))
+
+        Assert.Equal(1L, Number("EditLogin", "PostOffice", "jobs7", "Username", "bob", "NewPostOffice", "jobs7", "NewUsername", "robert",
+                                "NewPassword", "changed", "NewStatus", 0, "NewDescription", "Robert", "NewRights", "ADMIN"))
+        Assert.Equal(0L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
+        Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "jobs7", "Username", "robert")
+        Assert.Equal({"changed"}, Values(Found, "Password"))
+        Assert.Equal({"ADMIN"}, Values(Found, "Rights"))
+
+        Assert.Equal(1L, Number("RemoveLogin", "PostOffice", "jobs7", "Username", "alice"))
+        Assert.Equal(0L, Number("RemoveLogin", "PostOffice", "jobs7", "Username", "alice@jobs7"))
+    End Sub
+End Class

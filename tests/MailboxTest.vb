@@ -1,0 +1,100 @@
+Imports Xunit
+
+<Collection("Server")>
+Public Class MailboxTest
+    Private ReadOnly Server As Server
+
+    Public Sub New(ByVal Server As Server)
+        Me.Server = Server
+    End Sub
+
+    Private Function Number(ByVal Method As String, ParamArray Args() As Object) As Long
+        Return Server.Number("WSMailbox", Method, Args)
+    End Function
+
+    Private Function Text(ByVal Method As String, ParamArray Args() As Object) As String
+        Return Server.Text("WSMailbox", Method, Args)
+    End Function
+
+    Private Function AddMailbox(ByVal Postoffice As String, ByVal MailboxName As String, ByVal Status As Long, ByVal Limit As Long) As Long
+        Return Number("AddMailbox", "Postoffice", Postoffice, "MailboxName", MailboxName, "Status", Status, "Limit", Limit,
+                      "RedirectStatus", 0, "RedirectAddress", "")
+    End Function
+
+    <Fact>
+    Public Sub AddsGetsListsEditsAndRemovesMailboxes()
+        Assert.Equal(1L, AddMailbox("jobs3", "bob", 1, 1000))
+        Assert.Equal(1L, AddMailbox("jobs3", "alice", 9, 500))
+        Assert.Equal(0L, AddMailbox("jobs3", "bob", 1, 1000))
+        Assert.Equal(1L, Number("GetMailbox", "Postoffice", "jobs3", "MailboxName", "bob"))
+        Assert.Equal(0L, Number("GetMailbox", "Postoffice", "jobs3", "MailboxName", "carol"))
+        Dim Found = Server.Call("WSMailbox", "GetMailboxObjectProperties", "Postoffice", "jobs3", "MailboxName", "alice")
+        Assert.Equal({"0"}, Values(Found, "Status"))
+        Assert.Equal({"500"}, Values(Found, "Limit"))
+        Dim Listed = Server.Call("WSMailbox", "ListMailbox", "Postoffice", "jobs3", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"bob", "alice"}, Values(Listed, "MailboxName"))
+
+        Assert.Equal(1L, Number("EditMailbox", "Postoffice", "jobs3", "MailboxName", "bob", "NewMailboxName", "robert", "NewStatus", 3,
+                                "NewSize", -1, "NewLimit", 2000, "NewRedirectStatus", -1, "NewRedirectAddress", "robert@example.org"))
+        Found = Server.Call("WSMailbox", "GetMailboxObjectProperties", "Postoffice", "jobs3", "MailboxName", "robert")
+        Assert.Equal({"0"}, Values(Found, "Status"))
+        Assert.Equal({"2000"}, Values(Found, "Limit"))
+        Assert.Equal({"robert@example.org"}, Values(Found, "RedirectAddress"))
+
+        Assert.Equal(1L, Number("RemoveMailbox", "Postoffice", "jobs3", "MailboxName", "alice"))
+        Assert.Equal(0L, Number("RemoveMailbox", "Postoffice", "jobs3", "MailboxName", "alice"))
+    End Sub
+
+    <Fact>
+    Public Sub SetsTheAutoResponderFromTheAddressMap()
+        AddMailbox("jobs4", "bob", 1, 1000)
+        AddMailbox("jobs4", "alice", 1, 1000)
+        Server.Number("AddressMap", "AddAddressMap", "AccountName", "jobs4", "SourceAddress", "[SMTP:bob@example.org]",
+                      "DestinationAddress", "[SF:jobs4/bob]", "Scope", "0", "Status", 1)
+        Assert.Equal(1L, Number("SetAutoResponderDetails", "Postoffice", "jobs4", "MailboxName", "bob", "Subject", "Away",
+                                "MessageBody", "Back on Monday"))
+        Assert.Equal(1L, Number("SetAutoResponderContents", "Postoffice", "jobs4", "MailboxName", "alice",
+                                "Header", "Subject: Holiday", "MessageBody", "Gone"))
+        Assert.Equal("Away", Text("GetAutoResponderSubject", "Postoffice", "jobs4", "MailboxName", "bob"))
+        Assert.Equal("Holiday", Text("GetAutoResponderSubject", "Postoffice", "jobs4", "MailboxName", "alice"))
+        Dim Contents = Text("GetAutoResponderContents", "Postoffice", "jobs4", "MailboxName", "bob")
+        Assert.Contains("From: bob@example.org", Contents)
+        Assert.Contains("Reply-To: <bob@example.org>", Contents)
+        Assert.EndsWith("Back on Monday", Contents)
+
+        Assert.Equal(1L, Number("SetAutoResponderStatus", "Postoffice", "jobs4", "MailboxName", "bob", "Status", 1))
+        Assert.Equal(1L, Number("GetAutoResponderStatus", "Postoffice", "jobs4", "MailboxName", "bob"))
+        Assert.Equal(0L, Number("GetAutoResponderStatus", "Postoffice", "jobs4", "MailboxName", "alice"))
+        Number("SetAutoResponderStatus", "Postoffice", "jobs4", "MailboxName", "bob", "Status", 7)
+        Assert.Equal(0L, Number("GetAutoResponderStatus", "Postoffice", "jobs4", "MailboxName", "bob"))
+    End Sub
+
+    <Fact>
+    Public Sub SetsSignatures()
+        AddMailbox("jobs5", "bob", 1, 1000)
+        AddMailbox("jobs5", "alice", 1, 1000)
+        Assert.Equal(1L, Number("SetSignature", "Postoffice", "jobs5", "MailboxName", "bob", "NewSignature", "Bob, sales"))
+        Assert.Equal(1L, Number("SetSignature", "Postoffice", "jobs5", "MailboxName", "alice", "NewSignature", "Alice"))
+        Assert.Equal(0L, Number("SetSignature", "Postoffice", "jobs5", "MailboxName", "carol", "NewSignature", "Carol"))
+        Assert.Equal("Bob, sales", Text("GetSignature", "Postoffice", "jobs5", "MailboxName", "bob"))
+        Assert.Equal("Alice", Text("GetSignature", "Postoffice", "jobs5", "MailboxName", "alice"))
+
+        Assert.Equal(1L, Number("SetAutoSignatureStatus", "Account", "jobs5", "MailboxName", "bob", "Status", 1))
+        Assert.Equal(1L, Number("GetAutoSignatureStatus", "Account", "jobs5", "Mailbox", "bob"))
+        Assert.Equal(0L, Number("GetAutoSignatureStatus", "Account", "jobs5", "Mailbox", "alice"))
+    End Sub
+
+    <Fact>
+    Public Sub AnswersQuotaAndSize()
+        AddMailbox("jobs6", "bob", 1, 5000)
+        AddMailbox("jobs6", "alice", 1, 200)
+        Assert.Equal(5000L, Number("GetQuota", "Postoffice", "jobs6", "MailboxName", "bob"))
+        Assert.Equal(200L, Number("GetQuota", "Postoffice", "jobs6", "MailboxName", "alice"))
+        Assert.Equal(0L, Number("GetQuota", "Postoffice", "jobs6", "MailboxName", "carol"))
+        Assert.Equal(0L, Number("GetSize", "Postoffice", "jobs6", "MailboxName", "bob"))
+        Number("EditMailbox", "Postoffice", "jobs6", "MailboxName", "bob", "NewMailboxName", "bob", "NewStatus", 1,
+               "NewSize", 1234, "NewLimit", -1, "NewRedirectStatus", -1, "NewRedirectAddress", "")
+        Assert.Equal(1234L, Number("GetSize", "Postoffice", "jobs6", "MailboxName", "bob"))
+        Assert.Equal(5000L, Number("GetQuota", "Postoffice", "jobs6", "MailboxName", "bob"))
+    End Sub
+End Class
