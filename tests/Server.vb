@@ -35,8 +35,8 @@ Public Class Server
             Try
                 If Client.GetAsync(Address & "WSPostOffice.asmx?wsdl").Result.IsSuccessStatusCode Then Exit Do
             Catch ex As AggregateException
-                If Date.Now > Deadline OrElse Host.HasExited Then Throw
             End Try
+            If Date.Now > Deadline OrElse Host.HasExited Then Throw New InvalidOperationException("The server did not start.")
         Loop
     End Sub
 
