@@ -13,14 +13,12 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     ' A number that no caller set starts at -1, so that it matches anything.
     Protected Sub New(ParamArray KeyNames() As String)
         Me.KeyNames = KeyNames
-        For Each Prop In Properties()
+        For Each Prop In Properties
             If Prop.PropertyType Is GetType(Long) Then Prop.SetValue(Me, -1L)
         Next
     End Sub
 
-    Private Shared Function Properties() As PropertyInfo()
-        Return GetType(T).GetProperties(BindingFlags.Public Or BindingFlags.Instance)
-    End Function
+    Private Shared ReadOnly Properties As PropertyInfo() = GetType(T).GetProperties(BindingFlags.Public Or BindingFlags.Instance)
 
     Private Shared Function Same(A As Object, B As Object) As Boolean
         Return String.Equals(CStr(A), CStr(B), StringComparison.OrdinalIgnoreCase)
@@ -32,7 +30,7 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     End Function
 
     Private Function Matches(Item As T) As Boolean
-        For Each Prop In Properties()
+        For Each Prop In Properties
             Dim Wanted = Criterion(Prop.Name, Prop.GetValue(Me))
             If Wanted Is Nothing OrElse "".Equals(Wanted) OrElse (TypeOf Wanted Is Long AndAlso Wanted < 0) Then Continue For
             If Not Same(Wanted, Prop.GetValue(Item)) Then Return False
@@ -41,7 +39,7 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     End Function
 
     Private Shared Sub Copy(Source As T, Target As T)
-        For Each Prop In Properties()
+        For Each Prop In Properties
             Prop.SetValue(Target, Prop.GetValue(Source))
         Next
     End Sub
@@ -88,8 +86,8 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     ' Stores a copy unless a record with the same key is there; Replace then overwrites it.
     Protected Function Add(Optional Replace As Boolean = False) As Long
         SyncLock Stored
-            Dim Index = Stored.FindIndex(Function(Item) KeyNames.All(Function(Name) _
-                Same(GetType(T).GetProperty(Name).GetValue(Item), GetType(T).GetProperty(Name).GetValue(Me))))
+            Dim Keys = Properties.Where(Function(Prop) KeyNames.Contains(Prop.Name))
+            Dim Index = Stored.FindIndex(Function(Item) Keys.All(Function(Prop) Same(Prop.GetValue(Item), Prop.GetValue(Me))))
             If Index < 0 Then
                 Stored.Add(Clone())
             ElseIf Replace Then
@@ -114,7 +112,7 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     ' "(Nil)", -1 or a name "" keeps what is stored.
     Protected Function Edit(NewValues As Object(), ParamArray Names() As String) As Long
         SyncLock Stored
-            Dim Item = Stored.Find(AddressOf Matches)
+            Dim Item = Match()
             If Item Is Nothing Then Return 0
             For Index = 0 To Names.Length - 1
                 Dim NewValue = NewValues(Index)
