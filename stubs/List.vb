@@ -89,10 +89,7 @@ Public Class List
     End Function
 
     Public Function SetHeader(ByVal Postoffice As String, ByVal ListName As String, ByVal Text As String) As Long
-        Dim Item = Named(Postoffice, ListName)
-        If Item Is Nothing Then Return 0
-        Item.HeaderAnnotation = Text
-        Return 1
+        Return Update(Named(Postoffice, ListName), Sub(Item) Item.HeaderAnnotation = Text)
     End Function
 
     Public Function GetFooter(ByVal Postoffice As String, ByVal ListName As String) As String
@@ -101,9 +98,6 @@ Public Class List
     End Function
 
     Public Function SetFooter(ByVal Postoffice As String, ByVal ListName As String, ByVal Text As String) As Long
-        Dim Item = Named(Postoffice, ListName)
-        If Item Is Nothing Then Return 0
-        Item.FooterAnnotation = Text
-        Return 1
+        Return Update(Named(Postoffice, ListName), Sub(Item) Item.FooterAnnotation = Text)
     End Function
 End Class

@@ -60,11 +60,10 @@ Public Class Mailbox
     End Function
 
     Public Function SetAutoResponderContents(ByVal Header As String, ByVal Body As String) As Long
-        Dim Item = Match()
-        If Item Is Nothing Then Return 0
-        Item.AutoResponderHeader = Header
-        Item.AutoResponderBody = Body
-        Return 1
+        Return Update(Match(), Sub(Item)
+                                   Item.AutoResponderHeader = Header
+                                   Item.AutoResponderBody = Body
+                               End Sub)
     End Function
 
     Public Function GetAutoResponderContents() As String
@@ -83,10 +82,7 @@ Public Class Mailbox
     End Function
 
     Public Function SetAutoResponderStatus(ByVal Enabled As Boolean) As Long
-        Dim Item = Match()
-        If Item Is Nothing Then Return 0
-        Item.AutoResponderStatus = If(Enabled, 1, 0)
-        Return 1
+        Return Update(Match(), Sub(Item) Item.AutoResponderStatus = If(Enabled, 1, 0))
     End Function
 
     Public Function GetAutoResponderStatus() As Long
@@ -99,10 +95,7 @@ Public Class Mailbox
     End Function
 
     Public Function SetSignature(ByVal Postoffice As String, ByVal MailboxName As String, ByVal Text As String) As Long
-        Dim Item = Named(Postoffice, MailboxName)
-        If Item Is Nothing Then Return 0
-        Item.Signature = Text
-        Return 1
+        Return Update(Named(Postoffice, MailboxName), Sub(Item) Item.Signature = Text)
     End Function
 
     Public Function GetSignature(ByVal Postoffice As String, ByVal MailboxName As String) As String
@@ -111,10 +104,7 @@ Public Class Mailbox
     End Function
 
     Public Function SetAutoSignatureStatus(ByVal Postoffice As String, ByVal MailboxName As String, ByVal Status As Long) As Long
-        Dim Item = Named(Postoffice, MailboxName)
-        If Item Is Nothing Then Return 0
-        Item.AutoSignatureStatus = Status
-        Return 1
+        Return Update(Named(Postoffice, MailboxName), Sub(Item) Item.AutoSignatureStatus = Status)
     End Function
 
     Public Function GetAutoSignatureStatus(ByVal Postoffice As String, ByVal MailboxName As String) As Long

@@ -124,6 +124,15 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
         Return 1
     End Function
 
+    ' Makes the change to a record found before, under the store's lock; 1, or 0 when none was found.
+    Protected Shared Function Update(Item As T, Change As Action(Of T)) As Long
+        If Item Is Nothing Then Return 0
+        SyncLock Stored
+            Change(Item)
+        End SyncLock
+        Return 1
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
     End Sub
 End Class
