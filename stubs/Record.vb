@@ -9,6 +9,7 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     Private Shared ReadOnly Stored As New List(Of T)
     Private ReadOnly KeyNames As String()
     Private Position As Integer = -1
+    Private Criteria As Record(Of T)
 
     ' A number that no caller set starts at -1, so that it matches anything.
     Protected Sub New(ParamArray KeyNames() As String)
@@ -58,10 +59,11 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     End Function
 
     ' Copies the first match at or after From into this object and remembers where it stood.
+    ' FindNext goes on with the criteria this object held at FindFirst.
     Private Function Find(From As Integer) As Long
         SyncLock Stored
             For Index = From To Stored.Count - 1
-                If Matches(Stored(Index)) Then
+                If Criteria.Matches(Stored(Index)) Then
                     Copy(Stored(Index), Me)
                     Position = Index
                     Return 1
@@ -72,6 +74,7 @@ Public MustInherit Class Record(Of T As {Record(Of T), New})
     End Function
 
     Protected Function FindFirst() As Long
+        Criteria = Clone()
         Return Find(0)
     End Function
 

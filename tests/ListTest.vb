@@ -36,8 +36,12 @@ Public Class ListTest
         Assert.Equal({"0"}, Values(Found, "ListStatus"))
         Assert.Equal({"0"}, Values(Found, "ListType"))
         Assert.Equal({"chat@jobs13"}, Values(Found, "ListAddress"))
+        Assert.Equal(1L, AddList("jobs13", "fans", 1, 0))
+        Assert.Equal(1L, Number("SetHeader", "Postoffice", "jobs13", "ListName", "news", "ListHeader", "News header"))
         Dim Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 0, "MaxLength", 10)
-        Assert.Equal({"news", "chat"}, Values(Listed, "ListName"))
+        Assert.Equal({"news", "chat", "fans"}, Values(Listed, "ListName"))
+        Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 2, "MaxLength", 1)
+        Assert.Equal({"chat", "fans"}, Values(Listed, "ListName"))
 
         Assert.Equal(1L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))
         Assert.Equal(0L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))

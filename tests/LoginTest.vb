@@ -13,7 +13,7 @@ Public Class LoginTest
     End Function
 
     Private Function AddLogin(ByVal Username As String, ByVal Password As String) As Long
-        Return Number("AddLogin", "PostOffice", "jobs7", "Username", Username, "Password", Password, "Description", "",
+        Return Number("AddLogin", "PostOffice", "jobs7", "Username", Username, "Password", Password, "Description", Username,
                       "Status", 1, "Rights", "USER")
     End Function
 
