@@ -82,7 +82,9 @@ Public Class AddressMap
                             ByVal SourceAddress As String, _
                             ByVal Scope As String, _
                             ByVal Status As Long) As Long
-        Return GetAddressMapObjectProperties(AccountName, SourceAddress, "", Scope, Status, Nothing)
+        Dim ObjectProperties As MailEnable.Administration.AddressMap = Nothing
+        GetAddressMap = GetAddressMapObjectProperties(AccountName, SourceAddress, "", Scope, Status, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     'ListAddressMap 
@@ -131,10 +133,11 @@ Public Class AddressMap
                 Do
                     count = count + 1
                     If count > (Top + MaxLength) Then
+                        result = 2
                         Exit Do
                     End If
                     ' We need to double check the enumeration returned records
-                    If (MaxLength <> -1 And count >= Top) Then
+                    If (MaxLength <> -1 And count > Top) Then
                         ObjectArray.Add(AM.Clone)
                     End If
                     'Update the Object Properties

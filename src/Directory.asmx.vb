@@ -62,6 +62,7 @@ Public Class Directory
 
         result = AB.AddDirectory()
 
+        AB.Dispose()
         AB = Nothing
 
         Return (result)
@@ -71,7 +72,9 @@ Public Class Directory
     <WebMethod(Description:="Retrieve an existing Directory entry. Returns 1 if the Directory exists, otherwise returns 0.")> _
     Public Function GetDirectory(ByVal PostOffice As String, _
                                       ByVal DirectoryEntryID As String) As Long
-        Return GetDirectoryObjectProperties(PostOffice, DirectoryEntryID, Nothing)
+        Dim ObjectProperties As MailEnable.Administration.Directory = Nothing
+        GetDirectory = GetDirectoryObjectProperties(PostOffice, DirectoryEntryID, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
     'ListDirectory  
     <WebMethod(Description:="Returns a list of Directory Objects. Returns 0 if failure, 1 if complete, 2 if partial return")> _
@@ -95,9 +98,9 @@ Public Class Directory
             'Setup the Object Properties
             AB.Account = Postoffice
             AB.DisplayName = DisplayName
-            AB.DirectoryEntryID = ""
-            AB.DirectoryLocatorID = ""
-            AB.EntryType = 1
+            AB.DirectoryEntryID = DirectoryEntryID
+            AB.DirectoryLocatorID = DirectoryLocatorID
+            AB.EntryType = EntryType
             AB.MailAddress = MailAddress
 
             'Return only the top records
@@ -108,18 +111,19 @@ Public Class Directory
                 Do
                     count = count + 1
                     If count > (Top + MaxLength) Then
+                        result = 2
                         Exit Do
                     End If
                     ' We need to double check the enumeration returned records
-                    If (MaxLength <> -1 And count >= Top) Then
+                    If (MaxLength <> -1 And count > Top) Then
                         ObjectArray.Add(AB.Clone)
                     End If
                     'Update the Object Properties
                     AB.Account = Postoffice
                     AB.DisplayName = DisplayName
-                    AB.DirectoryEntryID = ""
-                    AB.DirectoryLocatorID = ""
-                    AB.EntryType = 1
+                    AB.DirectoryEntryID = DirectoryEntryID
+                    AB.DirectoryLocatorID = DirectoryLocatorID
+                    AB.EntryType = EntryType
                     AB.MailAddress = MailAddress
 
                 Loop While AB.FindNextDirectory = 1
@@ -178,6 +182,7 @@ Public Class Directory
 
         result = AB.RemoveDirectory
 
+        AB.Dispose()
         AB = Nothing
 
         Return (result)
@@ -215,6 +220,7 @@ Public Class Directory
                                     NewDisplayName _
                                  )
 
+        AB.Dispose()
         AB = Nothing
 
         Return (result)

@@ -82,7 +82,9 @@ Public Class Domain
     <WebMethod(Description:="Get an existing Domain. Returns 1 if the Domain exists, otherwise returns 0.")> _
    Public Function GetDomain(ByVal AccountName As String, _
                              ByVal DomainName As String) As Long
-        Return GetDomainObjectProperties(AccountName, DomainName, Nothing)
+        Dim ObjectProperties As MailEnable.Administration.Domain = Nothing
+        GetDomain = GetDomainObjectProperties(AccountName, DomainName, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     <WebMethod(Description:="Returns a list of Domain Objects. Returns 0 if failure, 1 if complete, 2 if partial return")> _
@@ -118,10 +120,11 @@ Public Class Domain
                 Do
                     count = count + 1
                     If count > (Top + MaxLength) Then
+                        result = 2
                         Exit Do
                     End If
                     ' We need to double check the enumeration returned records
-                    If (MaxLength <> -1 And count >= Top) Then
+                    If (MaxLength <> -1 And count > Top) Then
                         ObjectArray.Add(AD.Clone)
                     End If
                     'Update the Object Properties

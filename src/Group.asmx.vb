@@ -77,7 +77,9 @@ Public Class Group
    Public Function GetGroup(ByVal Postoffice As String, _
                               ByVal GroupName As String) As Long
 
-        Return GetGroupObjectProperties(Postoffice, GroupName, Nothing)
+        Dim ObjectProperties As MailEnable.Administration.Group = Nothing
+        GetGroup = GetGroupObjectProperties(Postoffice, GroupName, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
 
     End Function
    'GetGroupObjectProperties
@@ -131,10 +133,11 @@ Public Class Group
                 Do
                     count = count + 1
                     If count > (Top + MaxLength) Then
+                        result = 2
                         Exit Do
                     End If
                     ' We need to double check the enumeration returned records
-                    If (MaxLength <> -1 And count >= Top) Then
+                    If (MaxLength <> -1 And count > Top) Then
                         ObjectArray.Add(GR.Clone)
                     End If
                     'Update the Object Properties

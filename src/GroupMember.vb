@@ -74,7 +74,8 @@ Public Class GroupMember
     <WebMethod(Description:="Retrieve a Group Member. Returns 1 if the Group Member exists, otherwise returns 0.")> Public Function GetGroupMember(ByVal PostOffice As String, ByVal Group As String, ByVal MemberAddress As String) As Long
 
         Dim ObjectProperties As MailEnable.Administration.GroupMember = Nothing
-        Return GetGroupMemberObjectProperties(PostOffice, Group, MemberAddress, ObjectProperties)
+        GetGroupMember = GetGroupMemberObjectProperties(PostOffice, Group, MemberAddress, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     ''' <summary>
@@ -93,10 +94,10 @@ Public Class GroupMember
     End Function
 
     ''' <summary>
-    ''' Counter is the 1-based position of each match. Matches at positions Top through Top +
-    ''' MaxLength are copied. With Top = 3 and MaxLength = 2, positions 3, 4 and 5 are copied and
-    ''' the walk stops on reaching 6. A MaxLength of -1 copies nothing. Only 0 or 1 is ever returned
-    ''' here.
+    ''' Counter is the 1-based position of each match. Matches after position Top up to Top +
+    ''' MaxLength are copied. With Top = 3 and MaxLength = 2, positions 4 and 5 are copied and
+    ''' the walk stops on reaching 6, which returns 2 for a partial return. A MaxLength of -1
+    ''' copies nothing.
     ''' </summary>
     <WebMethod(Description:="Returns a list of GroupMember Objects. Returns 0 if failure, 1 if complete, 2 if partial return")> Public Function ListGroupMember(ByRef ObjectList() As Administration.GroupMember, ByVal PostOffice As String, ByVal Group As String, ByVal MemberAddress As String, ByVal Top As Long, ByVal MaxLength As Long) As Long
 
@@ -121,8 +122,8 @@ Public Class GroupMember
                 Do
                     Counter += 1
                     ' Stops the walk once past the range, so the rest of the matches are not read.
-                    If Counter > Top + MaxLength Then Exit Do
-                    If (MaxLength <> -1) And Counter >= Top Then
+                    If Counter > Top + MaxLength Then rVal = 2 : Exit Do
+                    If (MaxLength <> -1) And Counter > Top Then
 
                         ' Is within range of the returned result
                         ListArray.Add(TempObject.Clone())

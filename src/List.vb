@@ -80,7 +80,8 @@ Public Class List
 
     <WebMethod(Description:="Retrieve an existing List. Returns 1 if the list exists, otherwise returns 0.")> Public Function GetList(ByVal Postoffice As String, ByVal ListName As String) As Long
         Dim ObjectProperties As Administration.List = Nothing
-        Return GetListObjectProperties(Postoffice, ListName, ObjectProperties)
+        GetList = GetListObjectProperties(Postoffice, ListName, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     ''' <summary>
@@ -103,8 +104,8 @@ Public Class List
     End Function
 
     ''' <summary>
-    ''' Paging matches ListGroupMember. Matches at positions Top through Top + MaxLength are copied,
-    ''' a MaxLength of -1 copies nothing, and only 0 or 1 is returned.
+    ''' Paging matches ListGroupMember. Matches after position Top up to Top + MaxLength are copied,
+    ''' a MaxLength of -1 copies nothing, and 2 is returned when matches are left after the page.
     ''' </summary>
     <WebMethod(Description:="Returns a list of List Objects. Returns 0 if failure, 1 if complete, 2 if partial return")> Public Function ListList(ByRef ObjectList() As MailEnable.Administration.List, ByVal Postoffice As String, ByVal ListName As String, ByVal Top As Long, ByVal MaxLength As Long) As Long
 
@@ -128,8 +129,8 @@ Public Class List
                 rVal = 1
                 Do
                     Counter += 1
-                    If Counter > Top + MaxLength Then Exit Do
-                    If (MaxLength <> -1) And Counter >= Top Then
+                    If Counter > Top + MaxLength Then rVal = 2 : Exit Do
+                    If (MaxLength <> -1) And Counter > Top Then
                         ListArray.Add(TempObject.Clone)
                     End If
                     ' Writes back the same search values set before FindFirstList, so every

@@ -109,8 +109,9 @@ Public Class ListMember
 
     ''' <summary>
     ''' Status and ListMemberType are search criteria, so they are written again after each match
-    ''' along with the other keys. Paging matches ListGroupMember: positions Top through Top +
-    ''' MaxLength are copied, a MaxLength of -1 copies nothing, and only 0 or 1 is returned.
+    ''' along with the other keys. Paging matches ListGroupMember: positions after Top up to Top +
+    ''' MaxLength are copied, a MaxLength of -1 copies nothing, and 2 is returned when matches are
+    ''' left after the page.
     ''' </summary>
     <WebMethod(Description:="Returns a list of ListMember Objects. Returns 0 if failure, 1 if complete, 2 if partial return")> Public Function ListListMember(ByRef ObjectList() As MailEnable.Administration.ListMember, ByVal PostOffice As String, ByVal ListName As String, ByVal ListMemberAddress As String, ByVal Status As Long, ByVal ListMemberType As Long, ByVal Top As Long, ByVal MaxLength As Long) As Long
 
@@ -128,8 +129,8 @@ Public Class ListMember
                 rVal = 1
                 Do
                     Counter += 1
-                    If Counter > Top + MaxLength Then Exit Do
-                    If (MaxLength <> -1) And Counter >= Top Then
+                    If Counter > Top + MaxLength Then rVal = 2 : Exit Do
+                    If (MaxLength <> -1) And Counter > Top Then
                         ListArray.Add(TempObject.Clone)
                     End If
                     TempObject.AccountName = PostOffice

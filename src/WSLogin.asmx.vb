@@ -104,7 +104,10 @@ Public Class Login
         ObjectProperties.Password = ""
         ObjectProperties.Rights = ""
         ObjectProperties.Status = -1
-        ObjectProperties.UserName = Username & "@" & PostOffice
+        If InStr(Username, "@") = 0 Then
+            Username = Username & "@" & PostOffice
+        End If
+        ObjectProperties.UserName = Username
 
         GetLoginObjectProperties = ObjectProperties.GetLogin()
     End Function
@@ -114,6 +117,10 @@ Public Class Login
         Dim rc As Long = 0
         Dim LoginList As New List(Of MailEnable.Administration.Login)
 
+        If InStr(Username, "@") = 0 Then
+            Username = Username & "@" & PostOffice
+        End If
+
         Using Obj As New MailEnable.Administration.Login
             Obj.Account = PostOffice
             Obj.LastAttempt = -1
@@ -122,7 +129,7 @@ Public Class Login
             Obj.Password = ""
             Obj.Rights = ""
             Obj.Status = -1
-            Obj.UserName = Username & "@" & PostOffice
+            Obj.UserName = Username
 
             Dim Count As Long = 0
 
@@ -131,10 +138,11 @@ Public Class Login
                 Do
                     Count += 1
                     If Count > (Top + MaxLength) Then
+                        rc = 2
                         Exit Do
                     End If
 
-                    If (MaxLength <> -1) And (Count >= Top) Then
+                    If (MaxLength <> -1) And (Count > Top) Then
                         LoginList.Add(Obj.Clone)
                     End If
 
@@ -145,7 +153,7 @@ Public Class Login
                     Obj.Password = ""
                     Obj.Rights = ""
                     Obj.Status = -1
-                    Obj.UserName = Username & "@" & PostOffice
+                    Obj.UserName = Username
                 Loop While Obj.FindNextLogin = 1
             End If
             ObjectList = LoginList.ToArray()

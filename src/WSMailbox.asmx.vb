@@ -118,10 +118,11 @@ Public Class Mailbox
                 Do
                     Count += 1
                     If Count > (Top + MaxLength) Then
+                        rc = 2
                         Exit Do
                     End If
 
-                    If (MaxLength <> -1) And (Count >= Top) Then
+                    If (MaxLength <> -1) And (Count > Top) Then
                         MailboxList.Add(Obj.Clone)
                     End If
 

@@ -96,10 +96,11 @@ Public Class PostOffice
                 Do
                     Count += 1
                     If Count > (Top + MaxLength) Then
+                        rc = 2
                         Exit Do
                     End If
 
-                    If (MaxLength <> -1) And (Count >= Top) Then
+                    If (MaxLength <> -1) And (Count > Top) Then
                         PostOfficeList.Add(Obj.Clone)
                     End If
 

@@ -30,6 +30,10 @@ Public Class AddressMapTest
         Dim Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "SourceAddress", "", "DestinationAddress", "",
                                  "Scope", "", "Status", -1, "Top", 0, "MaxLength", 10)
         Assert.Equal({"[SMTP:bob@jobs9.example]", "[SMTP:alice@jobs9.example]"}, Values(Listed, "SourceAddress"))
+        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "Status", -1, "Top", 1, "MaxLength", 1)
+        Assert.Equal({"[SMTP:alice@jobs9.example]"}, Values(Listed, "SourceAddress"))
+        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "Status", -1, "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListAddressMapResult"))
 
         Assert.Equal(1L, Number("EditAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:bob@jobs9.example]", "DestinationAddress", "",
                                 "Scope", "", "Status", -1, "NewAccountName", "jobs9", "NewSourceAddress", "[SMTP:robert@jobs9.example]",

@@ -22,6 +22,12 @@ Public Class DirectoryTest
         Assert.Equal({"Bob", "Alice"}, Values(Listed, "DisplayName"))
         Dim Bob = Values(Listed, "DirectoryEntryID")(0)
         Assert.NotEqual(Bob, Values(Listed, "DirectoryEntryID")(1))
+        Listed = Server.Call("Directory", "ListDirectory", "Postoffice", "jobs10", "DirectoryEntryID", Bob, "EntryType", 1, "Top", 0, "MaxLength", 10)
+        Assert.Equal({"Bob"}, Values(Listed, "DisplayName"))
+        Listed = Server.Call("Directory", "ListDirectory", "Postoffice", "jobs10", "EntryType", 1, "Top", 1, "MaxLength", 1)
+        Assert.Equal({"Alice"}, Values(Listed, "DisplayName"))
+        Listed = Server.Call("Directory", "ListDirectory", "Postoffice", "jobs10", "EntryType", 1, "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListDirectoryResult"))
         Assert.Equal(1L, Number("GetDirectory", "PostOffice", "jobs10", "DirectoryEntryID", Bob))
         Assert.Equal(0L, Number("GetDirectory", "PostOffice", "jobs10", "DirectoryEntryID", "unknown"))
 

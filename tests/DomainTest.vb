@@ -31,6 +31,10 @@ Public Class DomainTest
         Dim Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "DomainName", "", "Status", -1, "DomainRedirectionHosts", "",
                                  "DomainRedirectionStatus", -1, "MailAddress", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"north.jobs8.example", "south.jobs8.example"}, Values(Listed, "DomainName"))
+        Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"south.jobs8.example"}, Values(Listed, "DomainName"))
+        Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListDomainResult"))
 
         Assert.Equal(1L, Number("EditDomain", "AccountName", "jobs8", "DomainName", "north.jobs8.example", "NewDomainName", "west.jobs8.example",
                                 "NewStatus", 1, "NewRedirectionStatus", 1, "NewRedirectionHosts", "mx.example", "NewAccountName", "jobs8"))

@@ -27,6 +27,10 @@ Public Class GroupTest
         Assert.Equal({"[SF:jobs11/staff]"}, Values(Found, "RecipientAddress"))
         Dim Listed = Server.Call("Group", "GroupList", "Postoffice", "jobs11", "GroupName", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"sales", "staff"}, Values(Listed, "GroupName"))
+        Listed = Server.Call("Group", "GroupList", "Postoffice", "jobs11", "GroupName", "", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"staff"}, Values(Listed, "GroupName"))
+        Listed = Server.Call("Group", "GroupList", "Postoffice", "jobs11", "GroupName", "", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "GroupListResult"))
 
         Assert.Equal(1L, Number("EditGroup", "Postoffice", "jobs11", "GroupName", "sales", "NewGroupName", "sellers", "NewGroupStatus", 0))
         Assert.Equal(0L, Number("GetGroup", "Postoffice", "jobs11", "GroupName", "sales"))
@@ -51,6 +55,10 @@ Public Class GroupTest
         Dim Listed = Server.Call("GroupMember", "ListGroupMember", "PostOffice", "jobs12", "Group", "team", "MemberAddress", "",
                                  "Top", 0, "MaxLength", 10)
         Assert.Equal({"bob@jobs12.example", "alice@jobs12.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("GroupMember", "ListGroupMember", "PostOffice", "jobs12", "Group", "team", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"alice@jobs12.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("GroupMember", "ListGroupMember", "PostOffice", "jobs12", "Group", "team", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListGroupMemberResult"))
 
         Assert.Equal(0L, Member("EditGroupMember", "PostOffice", "jobs12", "Group", "nobody", "MemberAddress", "bob@jobs12.example",
                                 "NewMemberAddress", "robert@jobs12.example", "NewPostoffice", "jobs12", "NewGroup", "team"))

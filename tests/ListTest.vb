@@ -40,8 +40,9 @@ Public Class ListTest
         Assert.Equal(1L, Number("SetHeader", "Postoffice", "jobs13", "ListName", "news", "ListHeader", "News header"))
         Dim Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"news", "chat", "fans"}, Values(Listed, "ListName"))
-        Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 2, "MaxLength", 1)
-        Assert.Equal({"chat", "fans"}, Values(Listed, "ListName"))
+        Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"chat"}, Values(Listed, "ListName"))
+        Assert.Equal({"2"}, Values(Listed, "ListListResult"))
 
         Assert.Equal(1L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))
         Assert.Equal(0L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))
@@ -102,6 +103,12 @@ Public Class ListTest
         Dim Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "",
                                  "Status", -1, "ListMemberType", -1, "Top", 0, "MaxLength", 10)
         Assert.Equal({"bob@jobs16.example", "alice@jobs16.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "Status", -1, "ListMemberType", -1,
+                             "Top", 1, "MaxLength", 1)
+        Assert.Equal({"alice@jobs16.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "Status", -1, "ListMemberType", -1,
+                             "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListListMemberResult"))
 
         Assert.Equal(1L, Member("EditListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example",
                                 "NewListMemberAddress", "robert@jobs16.example", "NewPostoffice", "jobs16", "NewListName", "news"))

@@ -31,6 +31,13 @@ Public Class LoginTest
         Assert.Equal({"other"}, Values(Found, "Password"))
         Dim Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"bob@jobs7", "alice@jobs7"}, Values(Listed, "UserName"))
+        Assert.Equal(1L, Number("GetLogin", "PostOffice", "jobs7", "Username", "alice@jobs7"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "alice@jobs7", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"alice@jobs7"}, Values(Listed, "UserName"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"alice@jobs7"}, Values(Listed, "UserName"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListLoginResult"))
 
         Assert.Equal(1L, Number("EditLogin", "PostOffice", "jobs7", "Username", "bob", "NewPostOffice", "jobs7", "NewUsername", "robert",
                                 "NewPassword", "changed", "NewStatus", 0, "NewDescription", "Robert", "NewRights", "ADMIN"))

@@ -33,6 +33,10 @@ Public Class MailboxTest
         Assert.Equal({"500"}, Values(Found, "Limit"))
         Dim Listed = Server.Call("WSMailbox", "ListMailbox", "Postoffice", "jobs3", "Top", 0, "MaxLength", 10)
         Assert.Equal({"bob", "alice"}, Values(Listed, "MailboxName"))
+        Listed = Server.Call("WSMailbox", "ListMailbox", "Postoffice", "jobs3", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"alice"}, Values(Listed, "MailboxName"))
+        Listed = Server.Call("WSMailbox", "ListMailbox", "Postoffice", "jobs3", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Listed, "ListMailboxResult"))
 
         Assert.Equal(1L, Number("EditMailbox", "Postoffice", "jobs3", "MailboxName", "bob", "NewMailboxName", "robert", "NewStatus", 3,
                                 "NewSize", -1, "NewLimit", 2000, "NewRedirectStatus", -1, "NewRedirectAddress", "robert@example.org"))

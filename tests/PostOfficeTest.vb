@@ -34,16 +34,19 @@ Public Class PostOfficeTest
     End Sub
 
     <Fact>
-    Public Sub ListsThePositionsFromTopThroughTopPlusMaxLength()
+    Public Sub ListsMaxLengthPositionsAfterTopAndTellsAPartialReturn()
         For Each Name In {"a.paging", "b.paging", "c.paging", "d.paging"}
             Number("AddPostoffice", "Account", "paging", "Name", Name, "Status", 1)
         Next
         Dim Page = Server.Call("WSPostOffice", "ListPostoffice", "Account", "paging", "Postoffice", "", "Top", 2, "MaxLength", 1)
+        Assert.Equal({"2"}, Values(Page, "ListPostofficeResult"))
+        Assert.Equal({"c.paging"}, Values(Page, "Name"))
+        Page = Server.Call("WSPostOffice", "ListPostoffice", "Account", "paging", "Postoffice", "", "Top", 2, "MaxLength", 2)
         Assert.Equal({"1"}, Values(Page, "ListPostofficeResult"))
-        Assert.Equal({"b.paging", "c.paging"}, Values(Page, "Name"))
+        Assert.Equal({"c.paging", "d.paging"}, Values(Page, "Name"))
 
         Page = Server.Call("WSPostOffice", "ListPostoffice", "Account", "paging", "Postoffice", "", "Top", 0, "MaxLength", -1)
-        Assert.Equal({"1"}, Values(Page, "ListPostofficeResult"))
+        Assert.Equal({"2"}, Values(Page, "ListPostofficeResult"))
         Assert.Empty(Values(Page, "Name"))
 
         Page = Server.Call("WSPostOffice", "ListPostoffice", "Account", "nobody", "Postoffice", "", "Top", 0, "MaxLength", 10)
