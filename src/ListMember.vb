@@ -77,7 +77,8 @@ Public Class ListMember
     <WebMethod(Description:="Retrieve an existing List Member. Returns 1 if the List Member exists, otherwise returns 0.")> Public Function GetListMember(ByVal PostOffice As String, ByVal ListName As String, ByVal ListMemberAddress As String) As Long
 
         Dim ObjectProperties As Administration.ListMember = Nothing
-        Return GetListMemberObjectProperties(PostOffice, ListName, ListMemberAddress, ObjectProperties)
+        GetListMember = GetListMemberObjectProperties(PostOffice, ListName, ListMemberAddress, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     ''' <summary>

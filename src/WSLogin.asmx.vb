@@ -92,6 +92,7 @@ Public Class Login
     Public Function GetLogin(ByVal PostOffice As String, ByVal Username As String) As Long
         Dim ObjectProperties As MailEnable.Administration.Login = Nothing
         GetLogin = GetLoginObjectProperties(PostOffice, Username, ObjectProperties)
+        If Not ObjectProperties Is Nothing Then ObjectProperties.Dispose()
     End Function
 
     <WebMethod(Description:="Gets the Properties of a Login")> _
