@@ -301,19 +301,19 @@ Public Class Mailbox
 
             Dim strFromAddress As String
             Dim strDisplayName As String
-            Dim FromLine As String
+            Dim strHeader As String
 
             strFromAddress = objMailbox.GetMailboxStringValue("ReplyAddress", "", True)
 
             If strFromAddress.Length = 0 Then
-                Using append As New MailEnable.Administration.AddressMap
-                    append.Account = Postoffice
-                    append.DestinationAddress = "[SF:" & Postoffice & "/" & MailboxName & "]"
-                    append.SourceAddress = ""
-                    append.Scope = ""
-                    append.Status = -1
-                    If append.GetAddressMap = 1 Then
-                        strFromAddress = Replace(append.SourceAddress, "[SMTP:", "")
+                Using objAddressMap As New MailEnable.Administration.AddressMap
+                    objAddressMap.Account = Postoffice
+                    objAddressMap.DestinationAddress = "[SF:" & Postoffice & "/" & MailboxName & "]"
+                    objAddressMap.SourceAddress = ""
+                    objAddressMap.Scope = ""
+                    objAddressMap.Status = -1
+                    If objAddressMap.GetAddressMap = 1 Then
+                        strFromAddress = Replace(objAddressMap.SourceAddress, "[SMTP:", "")
                         strFromAddress = Trim(Replace(strFromAddress, "]", ""))
                     End If
                 End Using
@@ -322,15 +322,15 @@ Public Class Mailbox
             strDisplayName = objMailbox.GetMailboxStringValue("DisplayName", "", True)
 
             If Len(strDisplayName) = 0 Then
-                FromLine = ("From: " & strFromAddress)
+                strHeader = ("From: " & strFromAddress)
             Else
-                FromLine = ("From: """ & strDisplayName & """ <" & strFromAddress & ">")
+                strHeader = ("From: """ & strDisplayName & """ <" & strFromAddress & ">")
             End If
 
-            FromLine = FromLine & vbNewLine & "Subject: " & Subject
-            FromLine = FromLine & vbNewLine & "Reply-To: <" & strFromAddress & ">"
+            strHeader = strHeader & vbNewLine & "Subject: " & Subject
+            strHeader = strHeader & vbNewLine & "Reply-To: <" & strFromAddress & ">"
 
-            Return objMailbox.SetAutoResponderContents(FromLine, MessageBody)
+            Return objMailbox.SetAutoResponderContents(strHeader, MessageBody)
         End Using
     End Function
 
