@@ -201,7 +201,7 @@ Public Class Group
             GR.GroupStatus = -1
             GR.RecipientAddress = ""
 
-            result = GR.EditGroup("[SF:" + Postoffice + "/" + NewGroupName + "]", Postoffice, NewGroupName, CStr(1), CInt(NewGroupStatus))
+            result = GR.EditGroup("[SF:" + Postoffice + "/" + NewGroupName + "]", Postoffice, NewGroupName, "1", CInt(NewGroupStatus))
 
         End Using
         Return (result)

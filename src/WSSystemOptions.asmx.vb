@@ -63,7 +63,7 @@ Public Class SystemOptions
             End If
         Finally
             If (Not (sysOption Is Nothing)) Then
-                DirectCast(sysOption, IDisposable).Dispose()
+                sysOption.Dispose()
             End If
         End Try
         Return retValue
