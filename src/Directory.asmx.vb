@@ -210,7 +210,6 @@ Public Class Directory
         AB.MailAddress = ""
         AB.DisplayName = ""
         AB.DirectoryLocatorID = ""
-        AB.MailAddress = ""
 
         result = AB.EditDirectory(NewDirectoryEntryID, _
                                     NewEntryType, _

@@ -181,7 +181,7 @@ Public Class List
             ' omitted fields.
             Returnvalue = TempObject.GetList
 
-            If ReturnValue = 1 Then
+            If Returnvalue = 1 Then
 
 
                 ' Any rename requested through NewAccountName or NewListName is discarded here.

@@ -47,7 +47,6 @@ Public Module ItemPropertyManager
     Function EraseProp(ByRef Props() As ItemProperty, ByVal PropName As String) As Long
         Dim rc As Long
         Dim PropsTemp As New List(Of ItemProperty)
-        Dim Appended As Boolean = False
         For Each PropField As ItemProperty In Props
             If (PropField.Name <> PropName) Then
                 PropsTemp.Add(PropField)
