@@ -13,39 +13,39 @@ Public Class AddressMapTest
     End Function
 
     Private Function Properties(ByVal SourceAddress As String) As XElement
-        Return Server.Call("AddressMap", "GetAddressMapObjectProperties", "AccountName", "jobs9", "SourceAddress", SourceAddress,
+        Return Server.Call("AddressMap", "GetAddressMapObjectProperties", "AccountName", "addressmaps", "SourceAddress", SourceAddress,
                            "DestinationAddress", "", "Scope", "", "Status", -1)
     End Function
 
     <Fact>
     Public Sub AddsGetsListsEditsAndRemovesAddressMaps()
-        Assert.Equal(1L, Number("AddAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:bob@jobs9.example]",
-                                "DestinationAddress", "[SF:jobs9/bob]", "Scope", "1", "Status", 1))
-        Assert.Equal(1L, Number("AddAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:alice@jobs9.example]",
-                                "DestinationAddress", "[SF:jobs9/alice]", "Scope", "7", "Status", 1))
-        Assert.Equal(1L, Number("GetAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:bob@jobs9.example]", "Scope", "", "Status", -1))
-        Dim Found = Properties("[SMTP:alice@jobs9.example]")
-        Assert.Equal({"[SF:jobs9/alice]"}, Values(Found, "DestinationAddress"))
+        Assert.Equal(1L, Number("AddAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:bob@addressmaps.example]",
+                                "DestinationAddress", "[SF:addressmaps/bob]", "Scope", "1", "Status", 1))
+        Assert.Equal(1L, Number("AddAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:alice@addressmaps.example]",
+                                "DestinationAddress", "[SF:addressmaps/alice]", "Scope", "7", "Status", 1))
+        Assert.Equal(1L, Number("GetAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:bob@addressmaps.example]", "Scope", "", "Status", -1))
+        Dim Found = Properties("[SMTP:alice@addressmaps.example]")
+        Assert.Equal({"[SF:addressmaps/alice]"}, Values(Found, "DestinationAddress"))
         Assert.Equal({"0"}, Values(Found, "Scope"))
-        Dim Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "SourceAddress", "", "DestinationAddress", "",
+        Dim Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "addressmaps", "SourceAddress", "", "DestinationAddress", "",
                                  "Scope", "", "Status", -1, "Top", 0, "MaxLength", 10)
-        Assert.Equal({"[SMTP:bob@jobs9.example]", "[SMTP:alice@jobs9.example]"}, Values(Listed, "SourceAddress"))
-        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "Status", -1, "Top", 1, "MaxLength", 1)
-        Assert.Equal({"[SMTP:alice@jobs9.example]"}, Values(Listed, "SourceAddress"))
-        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "jobs9", "Status", -1, "Top", 0, "MaxLength", 1)
+        Assert.Equal({"[SMTP:bob@addressmaps.example]", "[SMTP:alice@addressmaps.example]"}, Values(Listed, "SourceAddress"))
+        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "addressmaps", "Status", -1, "Top", 1, "MaxLength", 1)
+        Assert.Equal({"[SMTP:alice@addressmaps.example]"}, Values(Listed, "SourceAddress"))
+        Listed = Server.Call("AddressMap", "ListAddressMap", "AccountName", "addressmaps", "Status", -1, "Top", 0, "MaxLength", 1)
         Assert.Equal({"2"}, Values(Listed, "ListAddressMapResult"))
 
-        Assert.Equal(1L, Number("EditAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:bob@jobs9.example]", "DestinationAddress", "",
-                                "Scope", "", "Status", -1, "NewAccountName", "jobs9", "NewSourceAddress", "[SMTP:robert@jobs9.example]",
-                                "NewDestinationAddress", "[SF:jobs9/robert]", "NewScope", "2", "NewStatus", 0))
-        Assert.Equal({"[SF:jobs9/robert]"}, Values(Properties("[SMTP:robert@jobs9.example]"), "DestinationAddress"))
-        Assert.Equal(0L, Number("EditAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:bob@jobs9.example]", "DestinationAddress", "",
-                                "Scope", "", "Status", -1, "NewAccountName", "jobs9", "NewSourceAddress", "[SMTP:bob@jobs9.example]",
-                                "NewDestinationAddress", "[SF:jobs9/bob]", "NewScope", "0", "NewStatus", 1))
+        Assert.Equal(1L, Number("EditAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:bob@addressmaps.example]", "DestinationAddress", "",
+                                "Scope", "", "Status", -1, "NewAccountName", "addressmaps", "NewSourceAddress", "[SMTP:robert@addressmaps.example]",
+                                "NewDestinationAddress", "[SF:addressmaps/robert]", "NewScope", "2", "NewStatus", 0))
+        Assert.Equal({"[SF:addressmaps/robert]"}, Values(Properties("[SMTP:robert@addressmaps.example]"), "DestinationAddress"))
+        Assert.Equal(0L, Number("EditAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:bob@addressmaps.example]", "DestinationAddress", "",
+                                "Scope", "", "Status", -1, "NewAccountName", "addressmaps", "NewSourceAddress", "[SMTP:bob@addressmaps.example]",
+                                "NewDestinationAddress", "[SF:addressmaps/bob]", "NewScope", "0", "NewStatus", 1))
 
-        Assert.Equal(1L, Number("RemoveAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:alice@jobs9.example]",
+        Assert.Equal(1L, Number("RemoveAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:alice@addressmaps.example]",
                                 "DestinationAddress", "", "Scope", "", "Status", -1))
-        Assert.Equal(0L, Number("RemoveAddressMap", "AccountName", "jobs9", "SourceAddress", "[SMTP:alice@jobs9.example]",
+        Assert.Equal(0L, Number("RemoveAddressMap", "AccountName", "addressmaps", "SourceAddress", "[SMTP:alice@addressmaps.example]",
                                 "DestinationAddress", "", "Scope", "", "Status", -1))
     End Sub
 End Class

@@ -13,35 +13,35 @@ Public Class DomainTest
     End Function
 
     Private Function AddDomain(ByVal DomainName As String, ByVal Status As Long) As Long
-        Return Number("AddDomain", "AccountName", "jobs8", "DomainName", DomainName, "Status", Status, "RedirectionHosts", "",
+        Return Number("AddDomain", "AccountName", "domains", "DomainName", DomainName, "Status", Status, "RedirectionHosts", "",
                       "RedirectionStatus", 0)
     End Function
 
     Private Function Properties(ByVal DomainName As String) As XElement
-        Return Server.Call("Domain", "GetDomainObjectProperties", "AccountName", "jobs8", "DomainName", DomainName)
+        Return Server.Call("Domain", "GetDomainObjectProperties", "AccountName", "domains", "DomainName", DomainName)
     End Function
 
     <Fact>
     Public Sub AddsGetsListsEditsAndRemovesDomains()
-        Assert.Equal(1L, AddDomain("north.jobs8.example", 1))
-        Assert.Equal(1L, AddDomain("south.jobs8.example", 4))
-        Assert.Equal(0L, AddDomain("north.jobs8.example", 1))
-        Assert.Equal(1L, Number("GetDomain", "AccountName", "jobs8", "DomainName", "north.jobs8.example"))
-        Assert.Equal({"0"}, Values(Properties("south.jobs8.example"), "Status"))
-        Dim Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "DomainName", "", "Status", -1, "DomainRedirectionHosts", "",
+        Assert.Equal(1L, AddDomain("north.domains.example", 1))
+        Assert.Equal(1L, AddDomain("south.domains.example", 4))
+        Assert.Equal(0L, AddDomain("north.domains.example", 1))
+        Assert.Equal(1L, Number("GetDomain", "AccountName", "domains", "DomainName", "north.domains.example"))
+        Assert.Equal({"0"}, Values(Properties("south.domains.example"), "Status"))
+        Dim Listed = Server.Call("Domain", "ListDomain", "AccountName", "domains", "DomainName", "", "Status", -1, "DomainRedirectionHosts", "",
                                  "DomainRedirectionStatus", -1, "MailAddress", "", "Top", 0, "MaxLength", 10)
-        Assert.Equal({"north.jobs8.example", "south.jobs8.example"}, Values(Listed, "DomainName"))
-        Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "Top", 1, "MaxLength", 1)
-        Assert.Equal({"south.jobs8.example"}, Values(Listed, "DomainName"))
-        Listed = Server.Call("Domain", "ListDomain", "AccountName", "jobs8", "Top", 0, "MaxLength", 1)
+        Assert.Equal({"north.domains.example", "south.domains.example"}, Values(Listed, "DomainName"))
+        Listed = Server.Call("Domain", "ListDomain", "AccountName", "domains", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"south.domains.example"}, Values(Listed, "DomainName"))
+        Listed = Server.Call("Domain", "ListDomain", "AccountName", "domains", "Top", 0, "MaxLength", 1)
         Assert.Equal({"2"}, Values(Listed, "ListDomainResult"))
 
-        Assert.Equal(1L, Number("EditDomain", "AccountName", "jobs8", "DomainName", "north.jobs8.example", "NewDomainName", "west.jobs8.example",
-                                "NewStatus", 1, "NewRedirectionStatus", 1, "NewRedirectionHosts", "mx.example", "NewAccountName", "jobs8"))
-        Assert.Equal(0L, Number("GetDomain", "AccountName", "jobs8", "DomainName", "north.jobs8.example"))
-        Assert.Equal({"mx.example"}, Values(Properties("west.jobs8.example"), "DomainRedirectionHosts"))
+        Assert.Equal(1L, Number("EditDomain", "AccountName", "domains", "DomainName", "north.domains.example", "NewDomainName", "west.domains.example",
+                                "NewStatus", 1, "NewRedirectionStatus", 1, "NewRedirectionHosts", "mx.example", "NewAccountName", "domains"))
+        Assert.Equal(0L, Number("GetDomain", "AccountName", "domains", "DomainName", "north.domains.example"))
+        Assert.Equal({"mx.example"}, Values(Properties("west.domains.example"), "DomainRedirectionHosts"))
 
-        Assert.Equal(1L, Number("RemoveDomain", "AccountName", "jobs8", "DomainName", "south.jobs8.example"))
-        Assert.Equal(0L, Number("RemoveDomain", "AccountName", "jobs8", "DomainName", "south.jobs8.example"))
+        Assert.Equal(1L, Number("RemoveDomain", "AccountName", "domains", "DomainName", "south.domains.example"))
+        Assert.Equal(0L, Number("RemoveDomain", "AccountName", "domains", "DomainName", "south.domains.example"))
     End Sub
 End Class

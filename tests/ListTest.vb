@@ -27,96 +27,96 @@ Public Class ListTest
 
     <Fact>
     Public Sub AddsGetsListsAndRemovesLists()
-        Assert.Equal(0L, AddList("jobs13", "", 1, 0))
-        Assert.Equal(1L, AddList("jobs13", "news", 1, 1))
-        Assert.Equal(1L, AddList("jobs13", "chat", 5, 7))
-        Assert.Equal(0L, AddList("jobs13", "news", 1, 1))
-        Assert.Equal(1L, Number("GetList", "Postoffice", "jobs13", "ListName", "news"))
-        Dim Found = Properties("jobs13", "chat")
+        Assert.Equal(0L, AddList("lists", "", 1, 0))
+        Assert.Equal(1L, AddList("lists", "news", 1, 1))
+        Assert.Equal(1L, AddList("lists", "chat", 5, 7))
+        Assert.Equal(0L, AddList("lists", "news", 1, 1))
+        Assert.Equal(1L, Number("GetList", "Postoffice", "lists", "ListName", "news"))
+        Dim Found = Properties("lists", "chat")
         Assert.Equal({"0"}, Values(Found, "ListStatus"))
         Assert.Equal({"0"}, Values(Found, "ListType"))
-        Assert.Equal({"chat@jobs13"}, Values(Found, "ListAddress"))
-        Assert.Equal(1L, AddList("jobs13", "fans", 1, 0))
-        Assert.Equal(1L, Number("SetHeader", "Postoffice", "jobs13", "ListName", "news", "ListHeader", "News header"))
-        Dim Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"chat@lists"}, Values(Found, "ListAddress"))
+        Assert.Equal(1L, AddList("lists", "fans", 1, 0))
+        Assert.Equal(1L, Number("SetHeader", "Postoffice", "lists", "ListName", "news", "ListHeader", "News header"))
+        Dim Listed = Server.Call("List", "ListList", "Postoffice", "lists", "ListName", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"news", "chat", "fans"}, Values(Listed, "ListName"))
-        Listed = Server.Call("List", "ListList", "Postoffice", "jobs13", "ListName", "", "Top", 1, "MaxLength", 1)
+        Listed = Server.Call("List", "ListList", "Postoffice", "lists", "ListName", "", "Top", 1, "MaxLength", 1)
         Assert.Equal({"chat"}, Values(Listed, "ListName"))
         Assert.Equal({"2"}, Values(Listed, "ListListResult"))
 
-        Assert.Equal(1L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))
-        Assert.Equal(0L, Number("RemoveList", "Postoffice", "jobs13", "ListName", "chat"))
-        Assert.Equal(0L, Number("GetList", "Postoffice", "jobs13", "ListName", "chat"))
+        Assert.Equal(1L, Number("RemoveList", "Postoffice", "lists", "ListName", "chat"))
+        Assert.Equal(0L, Number("RemoveList", "Postoffice", "lists", "ListName", "chat"))
+        Assert.Equal(0L, Number("GetList", "Postoffice", "lists", "ListName", "chat"))
     End Sub
 
     <Fact>
     Public Sub EditsTheSettingsThatAreSentAndKeepsTheRest()
-        AddList("jobs14", "news", 1, 1)
-        AddList("jobs14", "chat", 1, 0)
-        Assert.Equal(1L, Number("EditList", "Postoffice", "jobs14", "ListName", "news", "NewDescription", "Daily news", "NewListType", -1,
-                                "NewModeratorAddress", "editor@jobs14"))
-        Dim Found = Properties("jobs14", "news")
+        AddList("listsettings", "news", 1, 1)
+        AddList("listsettings", "chat", 1, 0)
+        Assert.Equal(1L, Number("EditList", "Postoffice", "listsettings", "ListName", "news", "NewDescription", "Daily news", "NewListType", -1,
+                                "NewModeratorAddress", "editor@listsettings"))
+        Dim Found = Properties("listsettings", "news")
         Assert.Equal({"Daily news"}, Values(Found, "Description"))
         Assert.Equal({"1"}, Values(Found, "ListType"))
         Assert.Equal({"1"}, Values(Found, "ListStatus"))
-        Assert.Equal({"editor@jobs14"}, Values(Found, "ModeratorAddress"))
-        Assert.Equal({"news@jobs14"}, Values(Found, "ListAddress"))
+        Assert.Equal({"editor@listsettings"}, Values(Found, "ModeratorAddress"))
+        Assert.Equal({"news@listsettings"}, Values(Found, "ListAddress"))
 
-        Assert.Equal(1L, Number("EditListFull", "Postoffice", "jobs14", "ListName", "news", "NewStatus", 0, "NewSubjectPrefix", "[news]",
+        Assert.Equal(1L, Number("EditListFull", "Postoffice", "listsettings", "ListName", "news", "NewStatus", 0, "NewSubjectPrefix", "[news]",
                                 "NewMaxMessageSize", 2048, "NewDigestMode", -1))
-        Found = Properties("jobs14", "news")
+        Found = Properties("listsettings", "news")
         Assert.Equal({"0"}, Values(Found, "ListStatus"))
         Assert.Equal({"[news]"}, Values(Found, "SubjectPrefix"))
         Assert.Equal({"2048"}, Values(Found, "MaxMessageSize"))
         Assert.Equal({"Daily news"}, Values(Found, "Description"))
-        Assert.Equal({"chat list"}, Values(Properties("jobs14", "chat"), "Description"))
+        Assert.Equal({"chat list"}, Values(Properties("listsettings", "chat"), "Description"))
 
-        Assert.Equal(0L, Number("EditList", "Postoffice", "jobs14", "ListName", "nothing", "NewDescription", "None"))
-        Assert.Equal(0L, Number("EditListFull", "Postoffice", "jobs14", "ListName", "nothing", "NewDescription", "None"))
+        Assert.Equal(0L, Number("EditList", "Postoffice", "listsettings", "ListName", "nothing", "NewDescription", "None"))
+        Assert.Equal(0L, Number("EditListFull", "Postoffice", "listsettings", "ListName", "nothing", "NewDescription", "None"))
     End Sub
 
     <Fact>
     Public Sub SetsHeadersAndFooters()
-        AddList("jobs15", "news", 1, 0)
-        AddList("jobs15", "chat", 1, 0)
-        Assert.Equal(1L, Number("SetHeader", "Postoffice", "jobs15", "ListName", "news", "ListHeader", "News follows"))
-        Assert.Equal(1L, Number("SetFooter", "Postoffice", "jobs15", "ListName", "news", "ListFooter", "Unsubscribe here"))
-        Assert.Equal(1L, Number("SetHeader", "Postoffice", "jobs15", "ListName", "chat", "ListHeader", "Chat follows"))
-        Assert.Equal(0L, Number("SetHeader", "Postoffice", "jobs15", "ListName", "nothing", "ListHeader", "Lost"))
-        Assert.Equal("News follows", Server.Text("List", "GetHeader", "Postoffice", "jobs15", "ListName", "news"))
-        Assert.Equal("Unsubscribe here", Server.Text("List", "GetFooter", "Postoffice", "jobs15", "ListName", "news"))
-        Assert.Equal("Chat follows", Server.Text("List", "GetHeader", "Postoffice", "jobs15", "ListName", "chat"))
+        AddList("headerfooter", "news", 1, 0)
+        AddList("headerfooter", "chat", 1, 0)
+        Assert.Equal(1L, Number("SetHeader", "Postoffice", "headerfooter", "ListName", "news", "ListHeader", "News follows"))
+        Assert.Equal(1L, Number("SetFooter", "Postoffice", "headerfooter", "ListName", "news", "ListFooter", "Unsubscribe here"))
+        Assert.Equal(1L, Number("SetHeader", "Postoffice", "headerfooter", "ListName", "chat", "ListHeader", "Chat follows"))
+        Assert.Equal(0L, Number("SetHeader", "Postoffice", "headerfooter", "ListName", "nothing", "ListHeader", "Lost"))
+        Assert.Equal("News follows", Server.Text("List", "GetHeader", "Postoffice", "headerfooter", "ListName", "news"))
+        Assert.Equal("Unsubscribe here", Server.Text("List", "GetFooter", "Postoffice", "headerfooter", "ListName", "news"))
+        Assert.Equal("Chat follows", Server.Text("List", "GetHeader", "Postoffice", "headerfooter", "ListName", "chat"))
     End Sub
 
     <Fact>
     Public Sub AddsGetsListsEditsAndRemovesListMembers()
-        AddList("jobs16", "news", 1, 0)
-        Assert.Equal(0L, Member("AddListMember", "PostOffice", "jobs16", "ListName", "nothing", "ListMemberAddress", "bob@jobs16.example"))
-        Assert.Equal(1L, Member("AddListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example"))
-        Assert.Equal(1L, Member("AddListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "alice@jobs16.example"))
-        Assert.Equal(0L, Member("AddListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example"))
-        Assert.Equal(1L, Member("GetListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example"))
-        Dim Found = Server.Call("ListMember", "GetListMemberObjectProperties", "PostOffice", "jobs16", "ListName", "news",
-                                "ListMemberAddress", "alice@jobs16.example")
+        AddList("listmembers", "news", 1, 0)
+        Assert.Equal(0L, Member("AddListMember", "PostOffice", "listmembers", "ListName", "nothing", "ListMemberAddress", "bob@listmembers.example"))
+        Assert.Equal(1L, Member("AddListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "bob@listmembers.example"))
+        Assert.Equal(1L, Member("AddListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "alice@listmembers.example"))
+        Assert.Equal(0L, Member("AddListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "bob@listmembers.example"))
+        Assert.Equal(1L, Member("GetListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "bob@listmembers.example"))
+        Dim Found = Server.Call("ListMember", "GetListMemberObjectProperties", "PostOffice", "listmembers", "ListName", "news",
+                                "ListMemberAddress", "alice@listmembers.example")
         Assert.Equal({"1"}, Values(Found, "Status"))
         Assert.Equal({"0"}, Values(Found, "ListMemberType"))
-        Dim Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "",
+        Dim Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "",
                                  "Status", -1, "ListMemberType", -1, "Top", 0, "MaxLength", 10)
-        Assert.Equal({"bob@jobs16.example", "alice@jobs16.example"}, Values(Listed, "Address"))
-        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "Status", -1, "ListMemberType", -1,
+        Assert.Equal({"bob@listmembers.example", "alice@listmembers.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "listmembers", "ListName", "news", "Status", -1, "ListMemberType", -1,
                              "Top", 1, "MaxLength", 1)
-        Assert.Equal({"alice@jobs16.example"}, Values(Listed, "Address"))
-        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "jobs16", "ListName", "news", "Status", -1, "ListMemberType", -1,
+        Assert.Equal({"alice@listmembers.example"}, Values(Listed, "Address"))
+        Listed = Server.Call("ListMember", "ListListMember", "PostOffice", "listmembers", "ListName", "news", "Status", -1, "ListMemberType", -1,
                              "Top", 0, "MaxLength", 1)
         Assert.Equal({"2"}, Values(Listed, "ListListMemberResult"))
 
-        Assert.Equal(1L, Member("EditListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example",
-                                "NewListMemberAddress", "robert@jobs16.example", "NewPostoffice", "jobs16", "NewListName", "news"))
-        Assert.Equal(0L, Member("GetListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "bob@jobs16.example"))
-        Assert.Equal(1L, Member("GetListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "robert@jobs16.example"))
+        Assert.Equal(1L, Member("EditListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "bob@listmembers.example",
+                                "NewListMemberAddress", "robert@listmembers.example", "NewPostoffice", "listmembers", "NewListName", "news"))
+        Assert.Equal(0L, Member("GetListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "bob@listmembers.example"))
+        Assert.Equal(1L, Member("GetListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "robert@listmembers.example"))
 
-        Assert.Equal(0L, Member("RemoveListMember", "PostOffice", "jobs16", "ListName", "nothing", "ListMemberAddress", "alice@jobs16.example"))
-        Assert.Equal(1L, Member("RemoveListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "alice@jobs16.example"))
-        Assert.Equal(0L, Member("RemoveListMember", "PostOffice", "jobs16", "ListName", "news", "ListMemberAddress", "alice@jobs16.example"))
+        Assert.Equal(0L, Member("RemoveListMember", "PostOffice", "listmembers", "ListName", "nothing", "ListMemberAddress", "alice@listmembers.example"))
+        Assert.Equal(1L, Member("RemoveListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "alice@listmembers.example"))
+        Assert.Equal(0L, Member("RemoveListMember", "PostOffice", "listmembers", "ListName", "news", "ListMemberAddress", "alice@listmembers.example"))
     End Sub
 End Class

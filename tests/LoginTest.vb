@@ -13,7 +13,7 @@ Public Class LoginTest
     End Function
 
     Private Function AddLogin(ByVal Username As String, ByVal Password As String) As Long
-        Return Number("AddLogin", "PostOffice", "jobs7", "Username", Username, "Password", Password, "Description", Username,
+        Return Number("AddLogin", "PostOffice", "logins", "Username", Username, "Password", Password, "Description", Username,
                       "Status", 1, "Rights", "USER")
     End Function
 
@@ -21,32 +21,32 @@ Public Class LoginTest
     Public Sub AddsGetsListsEditsAndRemovesLogins()
         Assert.Equal(0L, AddLogin("bob", ""))
         Assert.Equal(0L, AddLogin("bob", "tab" & vbTab))
-        Assert.Equal(0L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
+        Assert.Equal(0L, Number("GetLogin", "PostOffice", "logins", "Username", "bob"))
         Assert.Equal(1L, AddLogin("bob", "secret"))
-        Assert.Equal(1L, AddLogin("alice@jobs7", "other"))
+        Assert.Equal(1L, AddLogin("alice@logins", "other"))
         Assert.Equal(0L, AddLogin("bob", "again"))
-        Assert.Equal(1L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
-        Dim Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "jobs7", "Username", "alice")
-        Assert.Equal({"alice@jobs7"}, Values(Found, "UserName"))
+        Assert.Equal(1L, Number("GetLogin", "PostOffice", "logins", "Username", "bob"))
+        Dim Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "logins", "Username", "alice")
+        Assert.Equal({"alice@logins"}, Values(Found, "UserName"))
         Assert.Equal({"other"}, Values(Found, "Password"))
-        Dim Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 0, "MaxLength", 10)
-        Assert.Equal({"bob@jobs7", "alice@jobs7"}, Values(Listed, "UserName"))
-        Assert.Equal(1L, Number("GetLogin", "PostOffice", "jobs7", "Username", "alice@jobs7"))
-        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "alice@jobs7", "Top", 0, "MaxLength", 10)
-        Assert.Equal({"alice@jobs7"}, Values(Listed, "UserName"))
-        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 1, "MaxLength", 1)
-        Assert.Equal({"alice@jobs7"}, Values(Listed, "UserName"))
-        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "jobs7", "Username", "", "Top", 0, "MaxLength", 1)
+        Dim Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "logins", "Username", "", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"bob@logins", "alice@logins"}, Values(Listed, "UserName"))
+        Assert.Equal(1L, Number("GetLogin", "PostOffice", "logins", "Username", "alice@logins"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "logins", "Username", "alice@logins", "Top", 0, "MaxLength", 10)
+        Assert.Equal({"alice@logins"}, Values(Listed, "UserName"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "logins", "Username", "", "Top", 1, "MaxLength", 1)
+        Assert.Equal({"alice@logins"}, Values(Listed, "UserName"))
+        Listed = Server.Call("WSLogin", "ListLogin", "PostOffice", "logins", "Username", "", "Top", 0, "MaxLength", 1)
         Assert.Equal({"2"}, Values(Listed, "ListLoginResult"))
 
-        Assert.Equal(1L, Number("EditLogin", "PostOffice", "jobs7", "Username", "bob", "NewPostOffice", "jobs7", "NewUsername", "robert",
+        Assert.Equal(1L, Number("EditLogin", "PostOffice", "logins", "Username", "bob", "NewPostOffice", "logins", "NewUsername", "robert",
                                 "NewPassword", "changed", "NewStatus", 0, "NewDescription", "Robert", "NewRights", "ADMIN"))
-        Assert.Equal(0L, Number("GetLogin", "PostOffice", "jobs7", "Username", "bob"))
-        Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "jobs7", "Username", "robert")
+        Assert.Equal(0L, Number("GetLogin", "PostOffice", "logins", "Username", "bob"))
+        Found = Server.Call("WSLogin", "GetLoginObjectProperties", "PostOffice", "logins", "Username", "robert")
         Assert.Equal({"changed"}, Values(Found, "Password"))
         Assert.Equal({"ADMIN"}, Values(Found, "Rights"))
 
-        Assert.Equal(1L, Number("RemoveLogin", "PostOffice", "jobs7", "Username", "alice"))
-        Assert.Equal(0L, Number("RemoveLogin", "PostOffice", "jobs7", "Username", "alice@jobs7"))
+        Assert.Equal(1L, Number("RemoveLogin", "PostOffice", "logins", "Username", "alice"))
+        Assert.Equal(0L, Number("RemoveLogin", "PostOffice", "logins", "Username", "alice@logins"))
     End Sub
 End Class

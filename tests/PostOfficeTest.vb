@@ -14,23 +14,23 @@ Public Class PostOfficeTest
 
     <Fact>
     Public Sub AddsGetsListsEditsAndRemovesPostoffices()
-        Assert.Equal(1L, Number("AddPostoffice", "Account", "jobs2", "Name", "north.example", "Status", 1))
-        Assert.Equal(1L, Number("AddPostoffice", "Account", "jobs2", "Name", "south.example", "Status", 7))
-        Assert.Equal(0L, Number("AddPostoffice", "Account", "jobs2", "Name", "north.example", "Status", 1))
-        Assert.Equal(1L, Number("GetPostoffice", "Account", "jobs2", "Name", "north.example"))
-        Dim Found = Server.Call("WSPostOffice", "GetPostofficeObjectProperties", "Account", "jobs2", "Name", "south.example")
+        Assert.Equal(1L, Number("AddPostoffice", "Account", "postoffices", "Name", "north.example", "Status", 1))
+        Assert.Equal(1L, Number("AddPostoffice", "Account", "postoffices", "Name", "south.example", "Status", 7))
+        Assert.Equal(0L, Number("AddPostoffice", "Account", "postoffices", "Name", "north.example", "Status", 1))
+        Assert.Equal(1L, Number("GetPostoffice", "Account", "postoffices", "Name", "north.example"))
+        Dim Found = Server.Call("WSPostOffice", "GetPostofficeObjectProperties", "Account", "postoffices", "Name", "south.example")
         Assert.Equal({"0"}, Values(Found, "Status"))
-        Dim Listed = Server.Call("WSPostOffice", "ListPostoffice", "Account", "jobs2", "Postoffice", "", "Top", 0, "MaxLength", 10)
+        Dim Listed = Server.Call("WSPostOffice", "ListPostoffice", "Account", "postoffices", "Postoffice", "", "Top", 0, "MaxLength", 10)
         Assert.Equal({"north.example", "south.example"}, Values(Listed, "Name"))
 
-        Assert.Equal(1L, Number("EditPostoffice", "Account", "jobs2", "Name", "north.example", "NewName", "east.example", "NewStatus", 0))
+        Assert.Equal(1L, Number("EditPostoffice", "Account", "postoffices", "Name", "north.example", "NewName", "east.example", "NewStatus", 0))
         Assert.Equal(0L, Number("GetPostoffice", "Account", "", "Name", "north.example"))
         Found = Server.Call("WSPostOffice", "GetPostofficeObjectProperties", "Account", "", "Name", "east.example")
         Assert.Equal({"east.example"}, Values(Found, "Account"))
         Assert.Equal({"0"}, Values(Found, "Status"))
 
-        Assert.Equal(1L, Number("RemovePostoffice", "Account", "jobs2", "Name", "south.example"))
-        Assert.Equal(0L, Number("RemovePostoffice", "Account", "jobs2", "Name", "south.example"))
+        Assert.Equal(1L, Number("RemovePostoffice", "Account", "postoffices", "Name", "south.example"))
+        Assert.Equal(0L, Number("RemovePostoffice", "Account", "postoffices", "Name", "south.example"))
     End Sub
 
     <Fact>

@@ -9,11 +9,11 @@ Public Class SystemOptionsTest
     End Sub
 
     Private Function SetOption(ByVal ValueName As String, ByVal Value As String) As Long
-        Return Server.Number("WSSystemOptions", "SetOption", "PostOffice", "jobs17", "Scope", 1, "ValueName", ValueName, "Value", Value)
+        Return Server.Number("WSSystemOptions", "SetOption", "PostOffice", "options", "Scope", 1, "ValueName", ValueName, "Value", Value)
     End Function
 
     Private Function GetOption(ByVal ValueName As String) As String
-        Return Server.Text("WSSystemOptions", "GetOption", "PostOffice", "jobs17", "Scope", 1, "ValueName", ValueName)
+        Return Server.Text("WSSystemOptions", "GetOption", "PostOffice", "options", "Scope", 1, "ValueName", ValueName)
     End Function
 
     <Fact>
