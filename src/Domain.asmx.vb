@@ -67,7 +67,7 @@ Public Class Domain
             If (Status < 0 Or Status > 1) Then
                 AD.Status = 0
             Else
-                AD.Status = CInt(Status)
+                AD.Status = Status
             End If
             AD.DomainRedirectionHosts = RedirectionHosts
             AD.DomainRedirectionStatus = CInt(RedirectionStatus)
@@ -189,7 +189,7 @@ Public Class Domain
                 NewStatus = 0
             End If
 
-            result = AD.EditDomain(NewDomainName, CInt(NewStatus), CInt(NewRedirectionStatus), NewRedirectionHosts, NewAccountName)
+            result = AD.EditDomain(NewDomainName, NewStatus, CInt(NewRedirectionStatus), NewRedirectionHosts, NewAccountName)
 
         End Using
         Return (result)

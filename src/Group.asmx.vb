@@ -61,7 +61,7 @@ Public Class Group
             If (GroupStatus < 0 Or GroupStatus > 1) Then
                 GR.GroupStatus = 0
             Else
-                GR.GroupStatus = CInt(GroupStatus)
+                GR.GroupStatus = GroupStatus
             End If
 
             GR.RecipientAddress = "[SF:" + Postoffice + "/" + GroupName + "]"
